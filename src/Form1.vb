@@ -337,9 +337,8 @@ Public Class Form1
                 sw.Dispose()
                 fsdelete.Dispose()
 
-                ' The value is computed before the file count advances. With 4 files it reports 0,
-                ' 25, 50 and 75, never 100.
-                Me.Converter.ReportProgress(CInt(i / fileCount * 100))
+                ' The share done with this file counted: with 4 files it reports 25, 50, 75 and 100.
+                Me.Converter.ReportProgress(CInt((i + 1) / fileCount * 100))
 
             Next
 
@@ -355,7 +354,7 @@ Public Class Form1
 
     Private Sub Converter_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles Converter.RunWorkerCompleted
 
-        ' Resets the bar to 0, since the last reported value is below 100.
+        ' Resets the bar to 0 for the next run.
         Me.ProgressBar.Value = 0
 
         Me.fileList.Clear()

@@ -46,6 +46,22 @@ Namespace My
     End Class
 End Namespace
 
+Namespace My
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()> _
+    Friend Module MySettingsProperty
+
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")> _
+        Friend ReadOnly Property Settings() As Global.ConvJpnToCn.My.MySettings
+            Get
+                Return Global.ConvJpnToCn.My.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace
+
 <Global.Microsoft.VisualBasic.HideModuleNameAttribute(), _
  Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "4.0.0.0"), _
  Global.System.Diagnostics.DebuggerNonUserCodeAttribute()> _
