@@ -62,7 +62,13 @@ Public Class Form1
     Private Sub getFileList(ByVal fpath As String, ByRef listbox As System.Windows.Forms.CheckedListBox)
 
         ' 指定フォルダ以下すべてのファイル名を取得する
-        Dim items As String() = System.IO.Directory.GetFiles(fpath)
+        Dim items As String()
+        Try
+            items = System.IO.Directory.GetFiles(fpath)
+        Catch ex As System.UnauthorizedAccessException
+            ' 読めないフォルダは飛ばす
+            Return
+        End Try
 
         If 0 < items.Length Then
             For i As Integer = LBound(items) To UBound(items)
@@ -330,11 +336,11 @@ Public Class Form1
                 ' sb until the writer flushes. The reader must be disposed first, since it was
                 ' opened with FileShare.Read only.
                 fsdelete = fi.Open(System.IO.FileMode.Create, System.IO.FileAccess.ReadWrite)
-                ' Reads use code page 932 but writes use the system ANSI code page; these match
-                ' only where the system code page is 932.
-                Dim sw As New System.IO.StreamWriter(fsdelete, System.Text.Encoding.Default)
-                sw.Write(sb)
-                sw.Dispose()
+                ' Reads use code page 932 but writes use UTF-8, which holds the kana and both
+                ' Chinese scripts whatever the system code page is.
+                Using sw As New System.IO.StreamWriter(fsdelete, System.Text.Encoding.UTF8)
+                    sw.Write(sb)
+                End Using
                 fsdelete.Dispose()
 
                 ' The share done with this file counted: with 4 files it reports 25, 50, 75 and 100.
@@ -360,6 +366,12 @@ Public Class Form1
         Me.fileList.Clear()
 
         setControlEnabled(True)
+
+        ' A file that could not be read or written ends the run; the files after it are left as
+        ' they are.
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(e.Error.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End If
 
     End Sub
 

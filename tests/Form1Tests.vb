@@ -134,6 +134,29 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub AFileThatCannotBeOpenedStopsTheRunAndShowsTheError()
+        Dim locked As String = SjisFile("locked.txt", "ｶﾅ")
+        Drag(New DataObject(DataFormats.FileDrop, {locked}))
+        Dim shown As New List(Of String)
+        Dim closer As New Timer() With {.Interval = 50}
+        AddHandler closer.Tick, Sub(sender, e)
+                                    For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot form).ToList()
+                                        shown.Add(box.Text)
+                                        box.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+
+        Using File.Open(locked, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            Convert(form.NoChangeRadio)
+        End Using
+
+        closer.Dispose()
+        Assert.Equal({form.Text}, shown)
+        Assert.Equal(sjis.GetBytes("ｶﾅ"), File.ReadAllBytes(locked))
+    End Sub
+
+    <Fact>
     Public Sub SimplifiedOptionConvertsToSimplifiedChinese()
         Assert.Equal("汉语国际カナ", ConvertOne(form.SimplifiedRadio, "漢語國際ｶﾅ"))
     End Sub
