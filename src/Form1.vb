@@ -17,7 +17,7 @@ Public Class Form1
     ''' <summary>
     ''' 全角変換リスト
     ''' </summary>
-    Private fw As Char() = {
+    Private halfWidthKana As Char() = {
     ChrW(&HFF61), ChrW(&HFF62), ChrW(&HFF63), ChrW(&HFF64), ChrW(&HFF65), ChrW(&HFF66), ChrW(&HFF67), ChrW(&HFF68),
     ChrW(&HFF69), ChrW(&HFF6A), ChrW(&HFF6B), ChrW(&HFF6C), ChrW(&HFF6D), ChrW(&HFF6E), ChrW(&HFF6F), ChrW(&HFF70),
     ChrW(&HFF71), ChrW(&HFF72), ChrW(&HFF73), ChrW(&HFF74), ChrW(&HFF75), ChrW(&HFF76), ChrW(&HFF77), ChrW(&HFF78),
@@ -30,7 +30,7 @@ Public Class Form1
     ''' <summary>
     ''' [&HFF65] to [&H30FB] 半角to全角用文字コード比較テーブル
     ''' </summary>
-    Private hw As Char() = {
+    Private fullWidthKana As Char() = {
     ChrW(&H3002), ChrW(&H300C), ChrW(&H300D), ChrW(&H3001), ChrW(&H30FB), ChrW(&H30F2), ChrW(&H30A1), ChrW(&H30A3),
     ChrW(&H30A5), ChrW(&H30A7), ChrW(&H30A9), ChrW(&H30E3), ChrW(&H30E5), ChrW(&H30E7), ChrW(&H30C3), ChrW(&H30FC),
     ChrW(&H30A2), ChrW(&H30A4), ChrW(&H30A6), ChrW(&H30A8), ChrW(&H30AA), ChrW(&H30AB), ChrW(&H30AD), ChrW(&H30AF),
@@ -289,13 +289,13 @@ Public Class Form1
                 buf = sb.ToString
 
                 ' まず半角カナを全角カナに変換
-                For j As Integer = 0 To Me.fw.Count - 1
+                For j As Integer = 0 To Me.halfWidthKana.Count - 1
 
-                    ' fw(j) becomes hw(j), so both arrays must stay the same length (63) and
-                    ' order. Each character is replaced on its own, so a voiced mark is not
-                    ' merged: "ｶﾞ" becomes "カ゛". The ・ and symbol replacements below must run
-                    ' after this loop, because half-width ･ only becomes ・ here.
-                    buf = buf.Replace(fw(j), hw(j))
+                    ' halfWidthKana(j) becomes fullWidthKana(j), so both arrays must stay the same
+                    ' length (63) and order. Each character is replaced on its own, so a voiced mark
+                    ' is not merged: "ｶﾞ" becomes "カ゛". The ・ and symbol replacements below must
+                    ' run after this loop, because half-width ･ only becomes ・ here.
+                    buf = buf.Replace(halfWidthKana(j), fullWidthKana(j))
 
                 Next
 
