@@ -10,9 +10,9 @@ Public Class Form1
     Private fileList As New ArrayList()
 
     ''' <summary>
-    ''' UnicodeChineseList
+    ''' 簡体・繁体変換の選択 (0 なし、1 簡体、2 繁体)
     ''' </summary>
-    Private unicodeChineseCount As Integer = 0
+    Private chineseConversion As Integer = 0
 
     ''' <summary>
     ''' 全角変換リスト
@@ -220,19 +220,19 @@ Public Class Form1
 
                     ' 簡体・繁体変換なし
 
-                    Me.unicodeChineseCount = 0
+                    Me.chineseConversion = 0
 
                 ElseIf Me.SimplifiedRadio.Checked Then
 
                     ' UnicodeChineseSimpleList
 
-                    Me.unicodeChineseCount = 1
+                    Me.chineseConversion = 1
 
                 ElseIf Me.TraditionalRadio.Checked Then
 
                     ' UnicodeChineseTradList
 
-                    Me.unicodeChineseCount = 2
+                    Me.chineseConversion = 2
 
                 End If
 
@@ -315,17 +315,17 @@ Public Class Form1
 
                 ' Set on the UI thread before RunWorkerAsync and only read here: 0 none, 1
                 ' simplified, 2 traditional.
-                If 0 = Me.unicodeChineseCount Then
+                If 0 = Me.chineseConversion Then
                     ' 簡体・繁体変換なし
 
                     sb = New System.Text.StringBuilder(buf)
 
-                ElseIf 1 = Me.unicodeChineseCount Then
+                ElseIf 1 = Me.chineseConversion Then
                     ' UnicodeChineseSimpleList
 
                     sb = New System.Text.StringBuilder(StrConv(buf, VbStrConv.SimplifiedChinese))
 
-                ElseIf 2 = Me.unicodeChineseCount Then
+                ElseIf 2 = Me.chineseConversion Then
                     ' UnicodeChineseTradList
 
                     sb = New System.Text.StringBuilder(StrConv(buf, VbStrConv.TraditionalChinese))
