@@ -264,7 +264,7 @@ Public Class Form1
 
             Dim fname As String = String.Empty
             Dim fstream As System.IO.FileStream = Nothing
-            Dim fsdelete As System.IO.FileStream = Nothing
+            Dim fswrite As System.IO.FileStream = Nothing
             Dim srfile As System.IO.StreamReader = Nothing
             Dim buf As String = String.Empty
 
@@ -335,13 +335,13 @@ Public Class Form1
                 ' FileMode.Create truncates the file at once, so from here the text exists only in
                 ' sb until the writer flushes. The reader must be disposed first, since it was
                 ' opened with FileShare.Read only.
-                fsdelete = fi.Open(System.IO.FileMode.Create, System.IO.FileAccess.ReadWrite)
+                fswrite = fi.Open(System.IO.FileMode.Create, System.IO.FileAccess.ReadWrite)
                 ' Reads use code page 932 but writes use UTF-8, which holds the kana and both
                 ' Chinese scripts whatever the system code page is.
-                Using sw As New System.IO.StreamWriter(fsdelete, System.Text.Encoding.UTF8)
+                Using sw As New System.IO.StreamWriter(fswrite, System.Text.Encoding.UTF8)
                     sw.Write(sb)
                 End Using
-                fsdelete.Dispose()
+                fswrite.Dispose()
 
                 ' The share done with this file counted: with 4 files it reports 25, 50, 75 and 100.
                 Me.Converter.ReportProgress(CInt((i + 1) / fileCount * 100))
