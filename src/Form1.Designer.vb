@@ -40,21 +40,21 @@ Partial Class Form1
         Me.FileListBox.FormattingEnabled = True
         Me.FileListBox.HorizontalScrollbar = True
         Me.FileListBox.Location = New System.Drawing.Point(12, 12)
-        Me.FileListBox.Name = "CheckedListBox1"
+        Me.FileListBox.Name = "FileListBox"
         Me.FileListBox.Size = New System.Drawing.Size(480, 276)
         Me.FileListBox.TabIndex = 0
         '
         'ProgressBar
         '
         Me.ProgressBar.Location = New System.Drawing.Point(12, 354)
-        Me.ProgressBar.Name = "ProgressBar1"
+        Me.ProgressBar.Name = "ProgressBar"
         Me.ProgressBar.Size = New System.Drawing.Size(480, 13)
         Me.ProgressBar.TabIndex = 1
         '
         'StartButton
         '
         Me.StartButton.Location = New System.Drawing.Point(12, 318)
-        Me.StartButton.Name = "Button1"
+        Me.StartButton.Name = "StartButton"
         Me.StartButton.Size = New System.Drawing.Size(100, 30)
         Me.StartButton.TabIndex = 2
         Me.StartButton.Text = "変換"
@@ -63,7 +63,7 @@ Partial Class Form1
         'ClearButton
         '
         Me.ClearButton.Location = New System.Drawing.Point(392, 294)
-        Me.ClearButton.Name = "Button2"
+        Me.ClearButton.Name = "ClearButton"
         Me.ClearButton.Size = New System.Drawing.Size(100, 30)
         Me.ClearButton.TabIndex = 3
         Me.ClearButton.Text = "リスト初期化"
@@ -80,7 +80,7 @@ Partial Class Form1
         Me.OptionsPanel.Controls.Add(Me.SimplifiedRadio)
         Me.OptionsPanel.Controls.Add(Me.NoChangeRadio)
         Me.OptionsPanel.Location = New System.Drawing.Point(134, 294)
-        Me.OptionsPanel.Name = "Panel1"
+        Me.OptionsPanel.Name = "OptionsPanel"
         Me.OptionsPanel.Size = New System.Drawing.Size(230, 54)
         Me.OptionsPanel.TabIndex = 4
         '
@@ -88,7 +88,7 @@ Partial Class Form1
         '
         Me.TraditionalRadio.AutoSize = True
         Me.TraditionalRadio.Location = New System.Drawing.Point(0, 31)
-        Me.TraditionalRadio.Name = "RadioButton3"
+        Me.TraditionalRadio.Name = "TraditionalRadio"
         Me.TraditionalRadio.Size = New System.Drawing.Size(155, 16)
         Me.TraditionalRadio.TabIndex = 2
         Me.TraditionalRadio.TabStop = True
@@ -99,7 +99,7 @@ Partial Class Form1
         '
         Me.SimplifiedRadio.AutoSize = True
         Me.SimplifiedRadio.Location = New System.Drawing.Point(0, 3)
-        Me.SimplifiedRadio.Name = "RadioButton2"
+        Me.SimplifiedRadio.Name = "SimplifiedRadio"
         Me.SimplifiedRadio.Size = New System.Drawing.Size(155, 16)
         Me.SimplifiedRadio.TabIndex = 1
         Me.SimplifiedRadio.Text = "UnicodeChineseSimpleList"
@@ -110,7 +110,7 @@ Partial Class Form1
         Me.NoChangeRadio.AutoSize = True
         Me.NoChangeRadio.Checked = True
         Me.NoChangeRadio.Location = New System.Drawing.Point(168, 3)
-        Me.NoChangeRadio.Name = "RadioButton1"
+        Me.NoChangeRadio.Name = "NoChangeRadio"
         Me.NoChangeRadio.Size = New System.Drawing.Size(59, 16)
         Me.NoChangeRadio.TabIndex = 0
         Me.NoChangeRadio.TabStop = True
